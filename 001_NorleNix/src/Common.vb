@@ -539,4 +539,204 @@ Public Class Common
     Public Overridable Function ConvertConfigFile(ByVal Filename As String, ByVal tempStr As String) As Boolean
     End Function
 
+#Region "Modbus 读写"
+    ''' <summary>
+    ''' The 16-bit words of the last reply, one per register, high byte first. A function 3 read
+    ''' longer than one chunk lands at the same word offsets as its registers.
+    ''' </summary>
+    Public Shared InData() As UInt16 = {}
+
+    ''' <summary>
+    ''' Reinterprets a 32-bit value as signed: 4294967295 gives -1 and 2147483648 gives
+    ''' -2147483648.
+    ''' </summary>
+    Public Shared Function Cint32(ByVal Data As UInt32) As Int32
+        If Data >= 2147483648UI Then
+            Cint32 = Data - 4294967296L
+        Else
+            Cint32 = Data
+        End If
+    End Function
+
+    ''' <summary>
+    ''' Sends a Modbus request over COM and stores the reply's 16-bit words in InData. Function 3
+    ''' requests are split into chunks of 120 registers. Each chunk is resent while the reply CRC
+    ''' does not match, as long as ByteCout lasts. Returns True only when the last checked reply
+    ''' passed its CRC, and ComData_Err is set to the opposite. For function 6, DataLeng is the
+    ''' value written. The progress bar moves from ProBarStart towards ProBarEnd as the chunks
+    ''' arrive; a ProBarStart of -1 leaves it alone.
+    ''' </summary>
+    Public Shared Function ReadWriteData(ByVal Addr As Byte, _
+                              ByVal FunNum As Byte, _
+                              ByVal StartAddr As UInt16, _
+                              ByVal DataLeng As UInt16, _
+                              ByVal ByteNum As UInt16, _
+                              ByVal ProBarStart As Integer, _
+                              ByVal ProBarEnd As Integer _
+                            ) As Boolean
+        Dim DataBuf() As Byte
+        Dim DataCount As UInt16
+        Dim ByteCout As Byte
+        Dim StartByteCout As Byte
+        Dim BufHead As UInt16 = 0 '接收缓冲区起始字节
+        Dim TotalLeng As UInt16 = DataLeng '进度条用的总长度
+
+        Dim ReadDataLeng, CurDataLeng As UInt16
+        Dim Finished As Boolean
+        Dim TotalChars As UInt16 = 120
+        DataCount = 0
+        BufHead = 0
+        ByteCout = 3
+        StartByteCout = 3
+        On Error GoTo Err_Exit
+        Com_Hold = True
+        If ProBarStart >= 0 Then ProgressBarShow(ProBarStart)
+        While True
+            ' Only function 3 is split. Example with DataLeng 250: 120 registers at StartAddr, 120
+            ' at StartAddr + 120, then 10 at StartAddr + 240, each landing in InData at the same
+            ' word offsets.
+            If DataLeng > TotalChars And FunNum = 3 Then
+                CurDataLeng = TotalChars
+            Else
+                CurDataLeng = DataLeng
+            End If
+            Do
+                Finished = False
+                If Com_Err Then
+                    GoTo Err_Exit
+                End If
+                ' ByteNum is the expected reply length: address, function, byte count, data and
+                ' two CRC bytes. Functions 3, 4 and 11 return two bytes per register, function 1
+                ' one byte per 8 coils rounded up, and functions 5 and 6 echo an 8-byte frame.
+                ' BufHead is the number of data bytes and StartByteCout is where they start.
+                If ByteNum = 0 Then
+                    If FunNum = 3 Or FunNum = 11 Or FunNum = 4 Then
+                        ByteNum = CurDataLeng * 2 + 5
+                        BufHead = ByteNum - 5
+                        StartByteCout = 3
+                    ElseIf FunNum = 1 Then
+                        ByteNum = IIf(CurDataLeng Mod 8 = 0, CurDataLeng \ 8, CurDataLeng \ 8 + 1) + 5
+                        BufHead = ByteNum - 5
+                        StartByteCout = 3
+                    ElseIf FunNum = 5 Then
+                        ByteNum = 8
+                        BufHead = ByteNum - 6
+                        StartByteCout = 4
+                    ElseIf FunNum = 6 Then
+                        ByteNum = 8
+                        BufHead = ByteNum - 6
+                        StartByteCout = 3
+                    End If
+                Else
+                    ' A ByteNum given by the caller is taken as the full reply length, with data
+                    ' from byte 3 up to the CRC.
+                    BufHead = ByteNum - 5
+                    StartByteCout = 3
+                End If
+                ' Request frame: address, function, start address and count, each 16-bit value
+                ' high byte first, then the CRC low byte before the high byte.
+                ReDim DataBuf(7)
+                DataBuf(0) = Addr
+                DataBuf(1) = FunNum
+                DataBuf(2) = (StartAddr + DataCount) >> 8
+                DataBuf(3) = (StartAddr + DataCount) And &HFF
+                DataBuf(4) = (CurDataLeng) >> 8
+                DataBuf(5) = (CurDataLeng) And &HFF
+                CRCH = &HFF : CRCL = &HFF
+                Calc_CRC(DataBuf(0))
+                Calc_CRC(DataBuf(1))
+                Calc_CRC(DataBuf(2))
+                Calc_CRC(DataBuf(3))
+                Calc_CRC(DataBuf(4))
+                Calc_CRC(DataBuf(5))
+                DataBuf(6) = CRCL
+                DataBuf(7) = CRCH
+
+                COM.WriteTimeout = 1000
+                COM.ReadTimeout = 1000
+                COM.DiscardOutBuffer()
+                COM.DiscardInBuffer()
+                COM.Write(DataBuf, 0, 8)
+
+                ' A function not listed above, called with no ByteNum, is sent without waiting for
+                ' a reply and returns False.
+                If ByteNum = 0 Then
+                    Return Finished
+                End If
+                ReDim DataBuf(ByteNum - 1)
+                ' The wait ends only when exactly ByteNum bytes are buffered or the 1 s timer
+                ' fires. If nothing arrived, Read throws TimeoutException after ReadTimeout and On
+                ' Error jumps to Err_Exit.
+                Tmr_Rxd_Flag = False
+                Tmr_Rxd.Interval = 1000
+                Tmr_Rxd.Enabled = True
+                Do While (COM.BytesToRead <> ByteNum And Not Tmr_Rxd_Flag)
+                    Application.DoEvents()
+                Loop
+                Tmr_Rxd.Enabled = False
+                COM.Read(DataBuf, 0, ByteNum)
+                COM.DiscardInBuffer()
+                ' The CRC is computed over every byte but the last two and compared against them,
+                ' low byte first.
+                CRCH = &HFF : CRCL = &HFF
+                For ReadDataLeng = 0 To ByteNum - 3 '算CRC
+                    Calc_CRC(DataBuf(ReadDataLeng))
+                    Application.DoEvents()
+                Next
+                If DataBuf(ByteNum - 2) = CRCL And DataBuf(ByteNum - 1) = CRCH Then
+                    ' Each register is stored as one word, high byte first: bytes &H12 &H34 give
+                    ' &H1234 at InData(register index + DataCount).
+                    For ReadDataLeng = 0 To BufHead - 1 Step 2
+                        If ReadDataLeng \ 2 + DataCount > InData.GetLength(0) - 1 Then
+                            ReDim Preserve InData(ReadDataLeng \ 2 + DataCount)
+                        End If
+                        InData(ReadDataLeng \ 2 + DataCount) = DataBuf(ReadDataLeng + StartByteCout)
+                        InData(ReadDataLeng \ 2 + DataCount) = (CUInt(InData(ReadDataLeng \ 2 + DataCount)) << 8) + DataBuf(ReadDataLeng + 1 + StartByteCout)
+                    Next
+                    Finished = True
+                End If
+                If Finished Then Exit Do
+                ByteCout -= 1
+            Loop While ByteCout > 0
+            ' A function 3 read moves the bar by the share of its registers done so far; any
+            ' other function ends it at ProBarEnd.
+            If ProBarStart >= 0 Then
+                If FunNum = 3 Then
+                    ProgressBarShow(ProBarStart + (ProBarEnd - ProBarStart) * (DataCount + CurDataLeng) \ TotalLeng)
+                Else
+                    ProgressBarShow(ProBarEnd)
+                End If
+            End If
+            ' Functions 1, 5 and 6 are never chunked, so one exchange ends them.
+            If DataLeng <= TotalChars Or FunNum = 1 Or FunNum = 5 Or FunNum = 6 Then Exit While
+            DataCount = DataCount + TotalChars
+            DataLeng = DataLeng - TotalChars
+            ' ByteNum is cleared so the next chunk's reply length is recomputed from its own
+            ' CurDataLeng.
+            ByteNum = 0
+        End While
+
+Err_Exit:
+        If Not Finished Then
+            ComData_Err = True
+        Else
+            ComData_Err = False
+        End If
+
+        Com_Hold = False
+        Return Finished
+    End Function
+
+    ''' <summary>
+    ''' A Windows Forms timer, so Tick runs on the UI thread only while messages are pumped; the
+    ''' receive loop calls Application.DoEvents for this reason.
+    ''' </summary>
+    Public Shared WithEvents Tmr_Rxd As New System.Windows.Forms.Timer
+
+    Public Shared Sub Tmr_Rxd_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Tmr_Rxd.Tick
+        Tmr_Rxd_Flag = True
+        Tmr_Rxd.Enabled = False
+    End Sub
+#End Region
+
 End Class

@@ -1,6 +1,6 @@
 Imports NorleNix
 
-Module Mod_MoreEvent
+Public Module Mod_MoreEvent
 
 
     Public Const MoreEventAddr As UInt32 = 30000
@@ -16,6 +16,16 @@ Module Mod_MoreEvent
     Public MoreEvent_E() As String = {"Auto Action Open", "Auto Action S1 Close", "Auto Action S2 Close", "Reserved", _
                                       "Manual Key Open", "Manual Key S1 Close", "Manual Key S2 Close", "Reserved", _
                                       "Remote Key Open", "Remote Key S1 Close", "Remote Key S2 Close", "Reserved"}
+    ''' <summary>
+    ''' S1 and S2 voltage states, indexed by the low (S1) and high (S2) byte of a sample's state
+    ''' register. Index 5 is generator start for S1 and over current for S2.
+    ''' </summary>
+    Public Volt_status1_C() As String = {"S1过压", "S1缺相", "S1过频", "S1欠频", "S1欠压", "发电机开机", "S1相序错", "S1正常"}
+    Public Volt_status1_TW() As String = {"S1過壓", "S1缺相", "S1過頻", "S1欠頻", "S1欠壓", "發電機開機", "S1相序錯", "S1正常"}
+    Public Volt_status1_E() As String = {"S1 Over Volt", "S1 Loss of Phase", "S1 Over Freq", "S1 Under Freq", "S1 Under Volt", "Gens Start", "S1 Phase Sequence Wrong", "S1 Normal"}
+    Public Volt_status2_C() As String = {"S2过压", "S2缺相", "S2过频", "S2欠频", "S2欠压", "负载过流", "S2相序错", "S2正常"}
+    Public Volt_status2_TW() As String = {"S2過壓", "S2缺相", "S2過頻", "S2欠頻", "S2欠壓", "負載過流", "S2相序錯", "S2正常"}
+    Public Volt_status2_E() As String = {"S2 Over Volt", "S2 Loss of Phase", "S2 Over Freq", "S2 Under Freq", "S2 Under Volt", "Over Current", "S2 Phase Sequence Wrong", "S2 Normal"}
     Public Display_Item_C() As String = {"UA1", "UB1", "UC1", "UA2", "UB2", "UC2", "IA", "IB", "IC", "Fre.1", "Fre.2", "PF", "kW"}
 
     Public Structure _MoreEventRecord_Big
@@ -83,10 +93,10 @@ Module Mod_MoreEvent
         Dim selectID As Int16
         Dim get_val As Boolean
         Try
-            SetProgressBarValue(20)
+            ProgressBarShow(20)
             Get_Val = ReadWriteData(ModAddr, 3, 30000, 2, 0, -1, 100)
             If Not Get_Val Then Return False
-            SetProgressBarValue(40)
+            ProgressBarShow(40)
             startID = InData(0)
             selectID = InData(1)
             ' An empty array rather than Nothing, so callers can loop over it when the count is
@@ -98,7 +108,7 @@ Module Mod_MoreEvent
                 ' of 15 registers. Event 2, for example, starts at 30002 + 904*2 = 31810.
                 Get_Val = ReadWriteData(ModAddr, 3, 30002 + RecordLen * i, 4, 0, -1, 100)
                 If Not Get_Val Then Return False
-                SetProgressBarValue(40 + 10 * (i + 1))
+                ProgressBarShow(40 + 10 * (i + 1))
                 Data = InData(0)
                 MoreEventRecord_Big(i).EventType = CStr(GetDisplayStr(MoreEvent_C, MoreEvent_TW, MoreEvent_E, Data))
                 ' Each register packs two fields, low byte first: year and month, day and hour,
@@ -107,7 +117,7 @@ Module Mod_MoreEvent
                 MoreEventRecord_Big(i).EventTime = Format((InData(2) >> 8), "00") & ":" & Format((InData(3) Mod 256), "00") & ":" & Format((InData(3) >> 8), "00")
                 MoreEventRecord_Big(i).MoreEvent_SmallAddr = 30002 + RecordLen * i
             Next
-            SetProgressBarValue(95)
+            ProgressBarShow(95)
             ' Reorders the list newest first. With 5 or more events, selectID is where the next
             ' write goes. For selectID = 2 the slots end up as 1, 0, 4, 3, 2.
             If startID < 5 Then
@@ -166,7 +176,7 @@ Module Mod_MoreEvent
                 MoreEventRecord_Small(i).S1电压情况 = (IIf(InData(n + 14) <> &HFFFF, GetDisplayStr(Volt_status1_C, Volt_status1_TW, Volt_status1_E, InData(n + 14) And &HFF), 0))
                 MoreEventRecord_Small(i).S2电压情况 = (IIf(InData(n + 14) <> &HFFFF, GetDisplayStr(Volt_status2_C, Volt_status2_TW, Volt_status2_E, InData(n + 14) >> 8), 0))
             Next
-            SetProgressBarValue(100)
+            ProgressBarShow(100)
             Return True
         Catch ex As Exception
             Return False
