@@ -169,7 +169,7 @@ Public Module Mod_MoreEvent
                 MoreEventRecord_Small(i).功率因数 = Format(IIf(InData(n + 11) <> &HFFFF, InData(n + 11), 0) / 100, "0.00")
                 ' Power is 32 bits, with the high word in register 13 and the low word in register
                 ' 12. High 1 and low 10 give 65546, shown as 6554.6.
-                MoreEventRecord_Small(i).功率 = Format(Cint32(CUInt((IIf(InData(n + 13) <> &HFFFF, InData(n + 13), 0) * 65536# + IIf(InData(n + 12) <> &HFFFF, InData(n + 12), 0))) / 10), "0.0")
+                MoreEventRecord_Small(i).功率 = Format(Cint32(CUInt((IIf(InData(n + 13) <> &HFFFF, InData(n + 13), 0) * 65536# + IIf(InData(n + 12) <> &HFFFF, InData(n + 12), 0)))) / 10, "0.0")
 
                 ' Register 14 holds the S1 state in its low byte and the S2 state in its high
                 ' byte.
