@@ -29,3 +29,38 @@ Module TestSupport
         CType(f.Controls.Find(name, True)(0), Button).PerformClick()
     End Sub
 End Module
+
+''' <summary>
+''' A simulated controller behind a pseudo-terminal pair: the program opens PortName, the
+''' controller serves the far end. Sim holds its state for the test to read.
+''' </summary>
+Public Class SimPort
+    Implements IDisposable
+    Public ReadOnly Sim As Stubs.Controller
+    Public ReadOnly PortName As String
+    Private ReadOnly Socat As Process
+
+    Public Sub New(ByVal seed As String)
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "ats-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        PortName = IO.Path.Combine(dir, "A")
+        Dim farEnd As String = IO.Path.Combine(dir, "B")
+        Socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & PortName & " pty,raw,echo=0,link=" & farEnd) With {.UseShellExecute = False})
+        Dim waited As Integer = 0
+        Do Until (IO.File.Exists(PortName) And IO.File.Exists(farEnd)) Or waited > 5000
+            Threading.Thread.Sleep(50) : waited += 50
+        Loop
+        Sim = New Stubs.Controller(SeedPath(seed))
+        Sim.Start(Stubs.Controller.OpenPort(farEnd))
+    End Sub
+
+    Public Shared Function SeedPath(ByVal name As String) As String
+        Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "seeds", name)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Sim.Stop()
+        If Not Socat.HasExited Then Socat.Kill()
+        Socat.WaitForExit()
+    End Sub
+End Class
