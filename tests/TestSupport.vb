@@ -64,3 +64,42 @@ Public Class SimPort
         Socat.WaitForExit()
     End Sub
 End Class
+
+''' <summary>
+''' The program's main window, shown once as My.Application shows it, with its timer stopped so
+''' that a test runs the ticks of HAT560_Main itself.
+''' </summary>
+Module HatApp
+    Public Function Main() As HAT500.FrmMain
+        Dim f As HAT500.FrmMain = HAT500.My.MyProject.Forms.FrmMain
+        If Not f.Visible Then f.Show()
+        f.TmrMain.Enabled = False
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' Runs n ticks of the state machine, as TmrMain does.
+    ''' </summary>
+    Public Sub Ticks(ByVal n As Integer)
+        For i As Integer = 1 To n
+            HAT500.MainF.HAT560_Main()
+            Application.DoEvents()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Chooses a port on the main window's tool strip, as a user picks it from the list.
+    ''' </summary>
+    Public Sub ChoosePort(ByVal name As String)
+        Dim box As ToolStripComboBox = Main().ToolStripComboBox2
+        If Not box.Items.Contains(name) Then box.Items.Add(name)
+        box.SelectedItem = name
+    End Sub
+
+    ''' <summary>
+    ''' Chooses the model on the tool strip.
+    ''' </summary>
+    Public Sub ChooseModel(ByVal name As String)
+        Main().ToolStripComboBox1.SelectedItem = name
+    End Sub
+End Module
