@@ -55,7 +55,7 @@ Public Class SimPort
     End Sub
 
     Public Shared Function SeedPath(ByVal name As String) As String
-        Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "seeds", name)
+        Return IO.Path.Combine(IO.Path.GetDirectoryName(GetType(SimPort).Assembly.Location), "seeds", name)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
