@@ -127,6 +127,9 @@ Module MainF
                             fr.Visible = False
                             fr.Visible = True
                             fr.Enabled = True
+                            ' Later enable changes save the page's edits: under Mono every modal box
+                            ' disables the main window and its pages, which would reload them.
+                            Define.ReadWriteFlag = False
                             HAT500.FrmMain.ToolStripLabel4.Text = IIf(InitValue(1) = 1, "Config File:", "配置文件：")
                             HAT500.FrmMain.ToolStripLabel4.Visible = True
                             HAT500.FrmMain.ToolStripTextBox4.Text = "BQ3H" '全称为ContrMonitorName
