@@ -5,7 +5,8 @@ Public Class HAT500StartTests
 
     <Fact>
     Public Sub Start_creates_the_port_sizes_the_tables_and_runs_the_state_machine()
-        ' A fresh main window, as the program opens it.
+        ' A fresh main window, as the program opens it, for the saved model HAT520N.
+        HAT500.My.MySettings.Default.ModName = "HAT520N"
         HAT500.My.MyProject.Forms.FrmMain = Nothing
         NorleNix.Common.COM = Nothing
         HAT500.Define.IndataConfig = Nothing
