@@ -148,8 +148,8 @@ Public Class Controller
                 If a >= Coils.Length Or (n <> &HFF00 And n <> 0) Then Return Nothing
                 Coils(a) = (n = &HFF00)
                 Return f.Clone()
-            Case 6 ' write a register
-                Registers(a) = n
+            Case 6 ' write a register; a clock word (&H80 to &H86) is stored as two decimal digits, tens in the high byte
+                Registers(a) = If(a >= &H80 And a <= &H86, (n \ 10) << 8 Or (n Mod 10), n)
                 Return f.Clone()
             Case 9 ' picture command
                 Return f.Clone()

@@ -60,12 +60,8 @@ Public Class HAT500CalibrationTests
     <Fact>
     Public Sub Clock_page_shows_the_BQ3H_clock_and_writes_the_PC_time()
         Dim power As Byte = NorleNix.Common.OperatePower
-        Using link As New SimPort("hat520n.txt")
+        Using link As New SimPort("bq3h.txt")
             Try
-                link.Sim.Model = "BQ3H"
-                ' 2024-03-15 19:47:52, Friday: two decimal digits a word, tens in the high byte.
-                Dim clock() As UInt16 = {&H204, &H3, &H105, &H109, &H407, &H502, 5}
-                clock.CopyTo(link.Sim.Registers, &H80)
                 NorleNix.Common.OperatePower = 4
                 HatApp.Main()
                 HatApp.ChooseModel("BQ3H")
@@ -73,19 +69,25 @@ Public Class HAT500CalibrationTests
                 HatApp.Main().ClockToolStripMenuItem.PerformClick()
                 HatApp.Ticks(12)
                 Dim page As HAT500.Frm_Calibrate_DataTime = HAT500.My.MyProject.Forms.Frm_Calibrate_DataTime
-                PumpUntil(Function() page.Time_Label.Text = "19:47:52")
-                Assert.Equal("2024-03-15" & If(NorleNix.Common.InitValue(1) = 0, "(五)", "(FRI)"), page.Date_Label.Text)
-                Assert.Equal("19:47:52", page.Time_Label.Text)
+                PumpUntil(Function() page.Time_Label.Text = "08:30:45")
+                Assert.Equal("2026-11-15" & If(NorleNix.Common.InitValue(1) = 0, "(二)", "(TUE)"), page.Date_Label.Text)
+                Assert.Equal("08:30:45", page.Time_Label.Text)
 
                 Dim before As Date = Now.AddSeconds(-1)
                 page.PCTime_Command.PerformClick()
                 HatApp.Ticks(1)
                 Dim after As Date = Now
                 Assert.Equal(0UI, CUInt(NorleNix.Common.ComCmd.WriteJZData))
-                Dim r() As UInt16 = link.Sim.Registers.Skip(&H80).Take(7).ToArray()
+                ' The controller keeps each as two decimal digits, tens in the high byte.
+                Dim r() As Integer = link.Sim.Registers.Skip(&H80).Take(7).Select(Function(w) (w >> 8) * 10 + (w And &HFF)).ToArray()
                 Dim written As New Date(2000 + r(0), r(1), r(2), r(3), r(4), r(5))
                 Assert.InRange(written, before, after)
-                Assert.Equal(CInt(written.DayOfWeek), CInt(r(6)))
+                Assert.Equal(CInt(written.DayOfWeek), r(6))
+                ' The page reads it back as it was written.
+                HatApp.Ticks(12)
+                PumpUntil(Function() page.Date_Label.Text.StartsWith(written.ToString("yyyy-MM-dd(")))
+                Assert.StartsWith(written.ToString("yyyy-MM-dd("), page.Date_Label.Text)
+                Assert.Equal(written.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), page.Time_Label.Text)
             Finally
                 NorleNix.Common.OperatePower = power
                 HatApp.ChooseModel("HAT520N")

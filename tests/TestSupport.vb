@@ -71,6 +71,9 @@ End Class
 ''' </summary>
 Module HatApp
     Public Function Main() As HAT500.FrmMain
+        ' The window opens the kept port as it loads: "USB" opens without a box, whatever an
+        ' earlier run kept.
+        If HAT500.My.MyProject.Forms.m_FrmMain Is Nothing Then HAT500.My.MySettings.Default.COM = "USB"
         Dim f As HAT500.FrmMain = HAT500.My.MyProject.Forms.FrmMain
         If Not f.Visible Then f.Show()
         f.TmrMain.Enabled = False

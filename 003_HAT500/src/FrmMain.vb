@@ -8,14 +8,16 @@ Public Class FrmMain
     Private Filling As Boolean = True
 
     Private Sub FrmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-        ' COM and inPw are never created by the library; Works needs COM.
-        NorleNix.Common.COM = New System.IO.Ports.SerialPort
+        ' COM and inPw are never created by the library; Works needs COM. It is named COM1 as on
+        ' Windows (Mono names it /dev/ttyS0), so that OpenCom keeps quiet for the default setting.
+        NorleNix.Common.COM = New System.IO.Ports.SerialPort("COM1")
         NorleNix.Common.inPw = New NorleNix.InPW
         NorleNix.Common.Frm_MDI = Me
         NorleNix.Common.ProgressBar = ToolStripProgressBar1
         NorleNix.Common.ButtonCancel = Button1
         Works()
         InitArrays()
+        Common.OpenCom()
         ToolStripComboBox1.SelectedItem = InitValue(0)
         ToolStripComboBox2.Items.AddRange(System.IO.Ports.SerialPort.GetPortNames())
         ToolStripComboBox2.Items.Add("USB")
