@@ -7,27 +7,30 @@ Public Class HAT500StartTests
     Public Sub Start_creates_the_port_sizes_the_tables_and_polls_the_kept_port()
         Dim version As String = NorleNix.Common.ContrMonitorSofVersion
         Using link As New SimPort("hat520n.txt")
-            ' A fresh main window, as the program opens it, for the saved model and port.
-            HAT500.My.MySettings.Default.ModName = "HAT520N"
-            HAT500.My.MySettings.Default.COM = link.PortName
-            HAT500.My.MyProject.Forms.FrmMain = Nothing
-            NorleNix.Common.COM = Nothing
-            NorleNix.Common.Com_Err = True
-            HAT500.Define.IndataConfig = Nothing
-            Dim f As HAT500.FrmMain = HAT500.My.MyProject.Forms.FrmMain
-            f.Show()
-            Assert.NotNull(NorleNix.Common.inPw)
-            Assert.True(f.TmrMain.Enabled)
-            f.TmrMain.Enabled = False
-            Assert.Equal(CInt(HAT500.Define.Config_Count), HAT500.Define.IndataConfig.Length)
-            Assert.Equal(HAT500.Define.IndataConfig.Length, HAT500.Define.ModConfig.Length)
-            Assert.Equal(43, HAT500.Define.RealTimeData.Length)
-            ' No port is chosen: the ticks talk to the controller on the kept one.
-            NorleNix.Common.ContrMonitorName = ""
-            HatApp.Ticks(12)
-            Assert.True(NorleNix.Common.COM.IsOpen)
-            Assert.Equal("HAT520N", NorleNix.Common.ContrMonitorName)
-            NorleNix.Common.ContrMonitorSofVersion = version
+            Try
+                ' A fresh main window, as the program opens it, for the saved model and port.
+                HAT500.My.MySettings.Default.ModName = "HAT520N"
+                HAT500.My.MySettings.Default.COM = link.PortName
+                HAT500.My.MyProject.Forms.FrmMain = Nothing
+                NorleNix.Common.COM = Nothing
+                NorleNix.Common.Com_Err = True
+                HAT500.Define.IndataConfig = Nothing
+                Dim f As HAT500.FrmMain = HAT500.My.MyProject.Forms.FrmMain
+                f.Show()
+                Assert.NotNull(NorleNix.Common.inPw)
+                Assert.True(f.TmrMain.Enabled)
+                f.TmrMain.Enabled = False
+                Assert.Equal(CInt(HAT500.Define.Config_Count), HAT500.Define.IndataConfig.Length)
+                Assert.Equal(HAT500.Define.IndataConfig.Length, HAT500.Define.ModConfig.Length)
+                Assert.Equal(43, HAT500.Define.RealTimeData.Length)
+                ' No port is chosen: the ticks talk to the controller on the kept one.
+                NorleNix.Common.ContrMonitorName = ""
+                HatApp.Ticks(12)
+                Assert.True(NorleNix.Common.COM.IsOpen)
+                Assert.Equal("HAT520N", NorleNix.Common.ContrMonitorName)
+            Finally
+                NorleNix.Common.ContrMonitorSofVersion = version
+            End Try
         End Using
     End Sub
 
