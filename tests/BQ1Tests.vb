@@ -68,9 +68,11 @@ Public Class BQ1Tests
     End Sub
 
     <Fact>
-    Public Sub Samples_scale_and_a_missing_reading_shows_0()
+    Public Sub Samples_scale_a_missing_reading_shows_0_and_a_lost_chunk_fails()
         ' Sample 1 of slot 1: S1 over volt in the low byte, S2 over current in the high byte.
         Link.Sim.Registers(30906 + 4 + 14) = &H500
+        ' Two spoiled replies in each of the first two chunks: each chunk has its own three tries.
+        Link.Line.SpoilNext(0, 1, 3, 4)
         Assert.True(ReadMoreEventlog_Small(30906))
         Dim s = MoreEventRecord_Small(0)
         Assert.Equal("221", s.VA1)
@@ -84,6 +86,9 @@ Public Class BQ1Tests
         Assert.Equal("0", MoreEventRecord_Small(59).VA2)
         Assert.Equal("0.00", MoreEventRecord_Small(59).频率2)
         Assert.Equal("228", MoreEventRecord_Small(29).VA2)
+        ' The first chunk's three replies spoiled: the later chunks arrive, yet the read fails.
+        Link.Line.SpoilNext(0, 1, 2)
+        Assert.False(ReadMoreEventlog_Small(30906))
     End Sub
 
     <Fact>

@@ -186,6 +186,18 @@ Public Class HAT500CalibrationTests
                 For Each p As Point In dark
                     pic.SetPixel(p.X, p.Y, Color.Black)
                 Next
+                ' A wrong password: nothing is written and nothing said.
+                NorleNix.Common.OperatePower = 0
+                Dim t As Timer = WhenOpen(Function(x) TypeOf x Is NorleNix.InPW, Sub(x)
+                                                                                    CType(x.Controls.Find("TextBox1", True)(0), TextBox).Text = "wrong"
+                                                                                    Click(x, "Button1")
+                                                                                End Sub)
+                f.SendPicture(pic)
+                Assert.Empty(TicksClosingBoxes(12))
+                t.Stop()
+                Assert.False(NorleNix.Common.ComCmd.WritePicture)
+                Assert.Empty(link.Sim.Picture)
+                NorleNix.Common.OperatePower = 4
                 f.SendPicture(pic)
                 Dim shown As List(Of String) = TicksClosingBoxes(12)
                 Assert.Equal({HAT500.Common.Info(HAT500.ParaSet.info_Text.模块配置写入完成)}, shown)
@@ -197,6 +209,13 @@ Public Class HAT500CalibrationTests
                     Assert.Equal(1 << (p.Y Mod 8), CInt(got((p.Y \ 8) * 132 + p.X)))
                 Next
                 Assert.Equal(dark.Length, got.Count(Function(b) b <> 0))
+                ' Font-sized data, past 65535 hex characters, is written whole, though two replies in
+                ' each of the first two chunks come spoiled: each chunk has its own three tries.
+                link.Line.SpoilNext(0, 1, 3, 4)
+                Dim font() As Byte = Enumerable.Range(0, 33000).Select(Function(i) CByte(i Mod 251)).ToArray()
+                Dim hexText As String = String.Concat(font.Select(Function(b) b.ToString("X2")))
+                Assert.True(HAT500.Common.ReadWriteZiKu(0, 10, &H100000UL, hexText.Length, hexText))
+                Assert.Equal(font, link.Sim.PictureBytes(&H100000UI, font.Length))
             Finally
                 NorleNix.Common.OperatePower = power
             End Try

@@ -156,6 +156,21 @@ Public Class HAT500CommandTests
         Assert.Equal(1, CInt(HAT500.Define.CancelFlag))
     End Sub
 
+    <Fact>
+    Public Sub A_read_longer_than_a_chunk_keeps_every_chunk_and_fails_when_one_is_lost()
+        Dim sim As Stubs.Controller = Connect()
+        For r As Integer = 0 To 129
+            sim.Registers(r) = r + 1
+        Next
+        ' The first chunk's three replies spoiled: the second chunk arrives, yet the read fails.
+        Link.Line.SpoilNext(0, 1, 2)
+        Assert.False(HAT500.Common.ReadWriteData(NorleNix.Common.ModAddr, 3, 0, 130))
+        ' Two spoiled replies in each chunk: each chunk has its own three tries.
+        Link.Line.SpoilNext(0, 1, 3, 4)
+        Assert.True(HAT500.Common.ReadWriteData(NorleNix.Common.ModAddr, 3, 0, 130))
+        Assert.Equal(Enumerable.Range(1, 130), HAT500.Define.InData.Take(130).Select(Function(v) CInt(v)))
+    End Sub
+
     ''' <summary>
     ''' Reads the log from the event page and returns the grid's rows as their cells' texts.
     ''' </summary>

@@ -63,17 +63,23 @@ Public Class NorleNixTests
     End Sub
 
     <Fact>
-    Public Sub DebugPrint_appends_to_an_existing_log_only()
+    Public Sub DebugPrint_appends_to_an_existing_log_only_and_an_exception_also_to_Error_txt()
         Dim log As String = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & "\Log.txt"
+        Dim errors As String = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & "\Error.txt"
         Try
             If IO.File.Exists(log) Then IO.File.Delete(log)
+            If IO.File.Exists(errors) Then IO.File.Delete(errors)
             Common.debugPrint("first")
             Assert.False(IO.File.Exists(log))
             IO.File.WriteAllText(log, "old" & vbCrLf)
             Common.debugPrint("second")
             Assert.Equal("old" & vbCrLf & "second" & vbCrLf, IO.File.ReadAllText(log))
+            Common.debugPrint("failed", True)
+            Assert.Equal("failed" & vbCrLf, IO.File.ReadAllText(errors))
+            Assert.Equal("old" & vbCrLf & "second" & vbCrLf & "failed" & vbCrLf, IO.File.ReadAllText(log))
         Finally
             If IO.File.Exists(log) Then IO.File.Delete(log)
+            If IO.File.Exists(errors) Then IO.File.Delete(errors)
         End Try
     End Sub
 

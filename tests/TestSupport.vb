@@ -38,6 +38,7 @@ Public Class SimPort
     Implements IDisposable
     Public ReadOnly Sim As Stubs.Controller
     Public ReadOnly PortName As String
+    Public ReadOnly Line As LineFault
     Private ReadOnly Socat As Process
 
     Public Sub New(ByVal seed As String)
@@ -51,7 +52,8 @@ Public Class SimPort
             Threading.Thread.Sleep(50) : waited += 50
         Loop
         Sim = New Stubs.Controller(SeedPath(seed))
-        Sim.Start(Stubs.Controller.OpenPort(farEnd))
+        Line = New LineFault(Stubs.Controller.OpenPort(farEnd))
+        Sim.Start(Line)
     End Sub
 
     Public Shared Function SeedPath(ByVal name As String) As String
@@ -62,6 +64,91 @@ Public Class SimPort
         Sim.Stop()
         If Not Socat.HasExited Then Socat.Kill()
         Socat.WaitForExit()
+    End Sub
+End Class
+
+''' <summary>
+''' The controller's end of the line. Replies pass unchanged, except those that SpoilNext names:
+''' they arrive with their last byte changed, as a noisy line gives them, so their CRC fails.
+''' </summary>
+Public Class LineFault
+    Inherits IO.Stream
+    Private ReadOnly Port As IO.Stream
+    Private ReadOnly Spoiled As New HashSet(Of Integer)
+    Private Sent As Integer
+
+    Public Sub New(ByVal port As IO.Stream)
+        Me.Port = port
+    End Sub
+
+    ''' <summary>
+    ''' Spoils the replies with these numbers, counted from 0 at the next reply.
+    ''' </summary>
+    Public Sub SpoilNext(ByVal ParamArray replies() As Integer)
+        Spoiled.Clear()
+        Spoiled.UnionWith(replies)
+        Sent = 0
+    End Sub
+
+    Public Overrides Sub Write(ByVal buffer() As Byte, ByVal offset As Integer, ByVal count As Integer)
+        Dim b() As Byte = buffer.Skip(offset).Take(count).ToArray()
+        If Spoiled.Contains(Sent) Then b(count - 1) = b(count - 1) Xor &HFF
+        Sent += 1
+        Port.Write(b, 0, count)
+    End Sub
+
+    Public Overrides Function Read(ByVal buffer() As Byte, ByVal offset As Integer, ByVal count As Integer) As Integer
+        Return Port.Read(buffer, offset, count)
+    End Function
+
+    Public Overrides Sub Flush()
+        Port.Flush()
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then Port.Dispose()
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Public Overrides ReadOnly Property CanRead As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property CanWrite As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property CanSeek As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property Length As Long
+        Get
+            Throw New NotSupportedException
+        End Get
+    End Property
+
+    Public Overrides Property Position As Long
+        Get
+            Throw New NotSupportedException
+        End Get
+        Set(ByVal value As Long)
+            Throw New NotSupportedException
+        End Set
+    End Property
+
+    Public Overrides Function Seek(ByVal offset As Long, ByVal origin As IO.SeekOrigin) As Long
+        Throw New NotSupportedException
+    End Function
+
+    Public Overrides Sub SetLength(ByVal value As Long)
+        Throw New NotSupportedException
     End Sub
 End Class
 

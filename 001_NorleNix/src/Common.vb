@@ -449,6 +449,7 @@ Public Class Common
         ' Nothing is logged unless this is an exception or debugLogFile is on.
         If (exceptionFlag = True) Or (debugLogFile = True) Then
             dllPath = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & "\Log.txt"
+            exceptionPath = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & "\Error.txt"
         Else
             Return
         End If
@@ -456,8 +457,9 @@ Public Class Common
         If (exceptionFlag = True) And (debugException = True) Then
             Try
                 ' The size limit is 1024*1024\2 = 524288 bytes. A larger file is copied to its own
-                ' name followed by a yyyyMMddHHmmss stamp and ".txt", then emptied.
-                If FileSystem.FileLen(exceptionPath) > 1024 * 1024 \ 2 Then
+                ' name followed by a yyyyMMddHHmmss stamp and ".txt", then emptied. A missing Error.txt
+                ' is created by the append.
+                If File.Exists(exceptionPath) AndAlso FileSystem.FileLen(exceptionPath) > 1024 * 1024 \ 2 Then
                     FileSystem.FileCopy(exceptionPath, exceptionPath & Format(Now, "yyyyMMddHHmmss").ToString & ".txt")
                     System.IO.File.Create(exceptionPath).Dispose()
                 End If
@@ -561,8 +563,8 @@ Public Class Common
     ''' <summary>
     ''' Sends a Modbus request over COM and stores the reply's 16-bit words in InData. Function 3
     ''' requests are split into chunks of 120 registers. Each chunk is resent while the reply CRC
-    ''' does not match, as long as ByteCout lasts. Returns True only when the last checked reply
-    ''' passed its CRC, and ComData_Err is set to the opposite. For function 6, DataLeng is the
+    ''' does not match, up to three tries. Returns True only when every chunk's reply passed its
+    ''' CRC, and ComData_Err is set to the opposite. For function 6, DataLeng is the
     ''' value written. The progress bar moves from ProBarStart towards ProBarEnd as the chunks
     ''' arrive; a ProBarStart of -1 leaves it alone.
     ''' </summary>
@@ -698,6 +700,8 @@ Public Class Common
                 If Finished Then Exit Do
                 ByteCout -= 1
             Loop While ByteCout > 0
+            ' A chunk that failed all its tries fails the whole read.
+            If Not Finished Then GoTo Err_Exit
             ' A function 3 read moves the bar by the share of its registers done so far; any
             ' other function ends it at ProBarEnd.
             If ProBarStart >= 0 Then
@@ -712,8 +716,9 @@ Public Class Common
             DataCount = DataCount + TotalChars
             DataLeng = DataLeng - TotalChars
             ' ByteNum is cleared so the next chunk's reply length is recomputed from its own
-            ' CurDataLeng.
+            ' CurDataLeng, and the next chunk gets its own three tries.
             ByteNum = 0
+            ByteCout = 3
         End While
 
 Err_Exit:

@@ -315,8 +315,8 @@ Err_Exit:
     ''' <summary>
     ''' Sends a Modbus request and stores the reply's 16-bit words in InData. Function 3 requests
     ''' are split into chunks of 120 registers on serial or 93 over USB. Each chunk is resent while
-    ''' the reply CRC does not match, as long as ByteCout lasts. Returns True only when the last
-    ''' checked reply passed its CRC, and ComData_Err is set to the opposite.
+    ''' the reply CRC does not match, up to three tries. Returns True only when every chunk's reply
+    ''' passed its CRC, and ComData_Err is set to the opposite.
     ''' </summary>
     Public Function ReadWriteData(ByVal Addr As Byte, _
                               ByVal FunNum As Byte, _
@@ -473,10 +473,10 @@ Err_Exit:
                     Calc_CRC(DataBuf(ReadDataLeng))
                     Application.DoEvents()
                 Next
-                ' Sets InData to 55 words (indices 0 to 54), keeping the first 55. 55 is the 51 +
-                ' 4 words of the two BQ3H configuration reads, and the copy below grows InData
+                ' Makes InData at least 55 words (indices 0 to 54), keeping what it holds. 55 is the
+                ' 51 + 4 words of the two BQ3H configuration reads, and the copy below grows InData
                 ' when a read needs more.
-                ReDim Preserve InData(54)
+                If InData Is Nothing OrElse InData.Length < 55 Then ReDim Preserve InData(54)
 
                 ' Configuration reads go to fixed offsets so that all blocks of one configuration
                 ' sit side by side in InData. This applies only while ComCmd.RConfig, RModeConfig
@@ -516,13 +516,16 @@ Err_Exit:
                 If Finished Then Exit Do
                 ByteCout -= 1
             Loop While ByteCout > 0
+            ' A chunk that failed all its tries fails the whole read.
+            If Not Finished Then GoTo Err_Exit
             ' Functions 1, 5 and 6 are never chunked, so one exchange ends them.
             If DataLeng <= TotalChars Or FunNum = 1 Or FunNum = 5 Or FunNum = 6 Then Exit While
             DataCount = DataCount + TotalChars
             DataLeng = DataLeng - TotalChars
             ' ByteNum is cleared so the next chunk's reply length is recomputed from its own
-            ' CurDataLeng.
+            ' CurDataLeng, and the next chunk gets its own three tries.
             ByteNum = 0
+            ByteCout = 3
         End While
 
 Err_Exit:
@@ -1089,7 +1092,7 @@ Err_Exit:
                         ) As Boolean
 
         Dim DataBuf(0) As Byte
-        Dim DataCount As UInt16 = 0
+        Dim DataCount As UInt64 = 0
         Dim ByteCout As Byte
         Dim StartByteCout As Byte
         Dim BufHead As UInt16 = 0 '接收缓冲区起始字节
@@ -1216,6 +1219,8 @@ Err_Exit:
             If DataLeng <= TotalChars Then Exit While
             DataCount = DataCount + TotalChars
             DataLeng = DataLeng - TotalChars
+            ' The next chunk gets its own three tries.
+            ByteCout = 3
         End While
         Finished = True
 Err_Exit:

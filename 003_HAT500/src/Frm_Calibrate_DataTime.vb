@@ -101,13 +101,15 @@ Public Class Frm_Calibrate_DataTime
 
     Private Sub PCTime_Command_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PCTime_Command.Click
         ReDim JZDataBuf(6)
-        JZDataBuf(0) = Val(Now.Year.ToString.Substring(2))
-        JZDataBuf(1) = Now.Month
-        JZDataBuf(2) = Now.Day
-        JZDataBuf(6) = CInt(Now.DayOfWeek)
-        JZDataBuf(3) = Now.Hour
-        JZDataBuf(4) = Now.Minute
-        JZDataBuf(5) = Now.Second
+        ' The PC time is read once, so all fields come from the same moment.
+        Dim pcTime As Date = Now
+        JZDataBuf(0) = Val(pcTime.Year.ToString.Substring(2))
+        JZDataBuf(1) = pcTime.Month
+        JZDataBuf(2) = pcTime.Day
+        JZDataBuf(6) = CInt(pcTime.DayOfWeek)
+        JZDataBuf(3) = pcTime.Hour
+        JZDataBuf(4) = pcTime.Minute
+        JZDataBuf(5) = pcTime.Second
         ComCmd.WriteJZData = (ModAddr << 16) + HAT560_Adjust_Addr + 0
     End Sub
 End Class

@@ -320,9 +320,9 @@ Module MainF
                                 HAT500.FrmMain.ToolStripProgressBar1.Visible = False
                             End If
                         End If
+                        MsgBox(Common.Info(ParaSet.info_Text.模块配置写入完成), MsgBoxStyle.Information, Common.Info(ParaSet.info_Text.提示))
                     End If
                     ComCmd.WritePicture = False
-                    MsgBox(Common.Info(ParaSet.info_Text.模块配置写入完成), MsgBoxStyle.Information, Common.Info(ParaSet.info_Text.提示))
                 End If
             Case Else
                 WorkNum = 1
@@ -393,7 +393,7 @@ Module MainF
                     End If
                 End If
                 If Not W_error Then
-                    If Common.ReadWriteData(0, 6, j, Define.IndataConfig(k), 0) = 0 Then
+                    If Common.ReadWriteData(ModAddr, 6, j, Define.IndataConfig(k), 0) = 0 Then
                         If MsgBox(Common.Info(ParaSet.info_Text.写入数据失败), MsgBoxStyle.Critical Or MsgBoxStyle.RetryCancel Or MsgBoxStyle.Question) = MsgBoxResult.Retry Then
                             ' Next adds 1 back, so the same word is retried.
                             k = k - 1    '若重试写配置信息
