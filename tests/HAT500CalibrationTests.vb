@@ -43,6 +43,16 @@ Public Class HAT500CalibrationTests
     End Function
 
     ''' <summary>
+    ''' Answers the password dialog, once it opens, with pw and OK.
+    ''' </summary>
+    Private Shared Function AnswerPassword(ByVal pw As String) As Timer
+        Return WhenOpen(Function(f) TypeOf f Is NorleNix.InPW, Sub(f)
+                                                                  CType(f.Controls.Find("TextBox1", True)(0), TextBox).Text = pw
+                                                                  Click(f, "Button1")
+                                                              End Sub)
+    End Function
+
+    ''' <summary>
     ''' Opens the voltage calibration page of the HAT520N and waits until it shows the live data.
     ''' </summary>
     Private Shared Function OpenVoltPage(ByVal link As SimPort) As HAT500.Frm_Calibrate_VoltCurrent520
@@ -146,11 +156,7 @@ Public Class HAT500CalibrationTests
                 Dim regs() As UInt16 = link.Sim.Registers.Skip(2000).Take(14).ToArray()
                 For Each pw As String In {NorleNix.Common.OperatePW(0, 0), NorleNix.Common.OperatePW(1, 0)}
                     NorleNix.Common.OperatePower = 0
-                    Dim answer As String = pw
-                    Dim t As Timer = WhenOpen(Function(f) TypeOf f Is NorleNix.InPW, Sub(f)
-                                                                                         CType(f.Controls.Find("TextBox1", True)(0), TextBox).Text = answer
-                                                                                         Click(f, "Button1")
-                                                                                     End Sub)
+                    Dim t As Timer = AnswerPassword(pw)
                     Try
                         page.Button8.PerformClick()   ' supply 1 back to 1000: slots 0-2 and 6-8
                         HatApp.Ticks(1)
@@ -188,13 +194,11 @@ Public Class HAT500CalibrationTests
                 Next
                 ' A wrong password: nothing is written and nothing said.
                 NorleNix.Common.OperatePower = 0
-                Dim t As Timer = WhenOpen(Function(x) TypeOf x Is NorleNix.InPW, Sub(x)
-                                                                                    CType(x.Controls.Find("TextBox1", True)(0), TextBox).Text = "wrong"
-                                                                                    Click(x, "Button1")
-                                                                                End Sub)
+                Dim t As Timer = AnswerPassword("wrong")
                 f.SendPicture(pic)
-                Assert.Empty(TicksClosingBoxes(12))
+                Dim said As List(Of String) = TicksClosingBoxes(12)
                 t.Stop()
+                Assert.Empty(said)
                 Assert.False(NorleNix.Common.ComCmd.WritePicture)
                 Assert.Empty(link.Sim.Picture)
                 NorleNix.Common.OperatePower = 4
