@@ -94,7 +94,7 @@ Public Module Mod_MoreEvent
         Dim get_val As Boolean
         Try
             ProgressBarShow(20)
-            Get_Val = ReadWriteData(ModAddr, 3, 30000, 2, 0, -1, 100)
+            Get_Val = ReadWriteData(ModAddr, 3, MoreEventAddr, 2, 0, -1, 100)
             If Not Get_Val Then Return False
             ProgressBarShow(40)
             startID = InData(0)
@@ -151,7 +151,7 @@ Public Module Mod_MoreEvent
             If Not Get_Val Then Return False
             ReDim MoreEventRecord_Small(59)
             For i = 0 To 59
-                n = i * 15
+                n = i * RecordLen
                 ' The value &HFFFF means no reading and is shown as 0.
                 MoreEventRecord_Small(i).VA1 = IIf(InData(n + 0) <> &HFFFF, InData(n + 0), 0)
                 MoreEventRecord_Small(i).VB1 = IIf(InData(n + 1) <> &HFFFF, InData(n + 1), 0)
@@ -191,7 +191,7 @@ Public Module Mod_MoreEvent
         Dim get_val As Boolean
         ' Zeroing register 30000 (the count) and register 30001 (the index) empties the log. It is
         ' sent to unit address 0, not ModAddr.
-        get_val = ReadWriteData(0, 6, 30000, 0, 0, -1, 100)
+        get_val = ReadWriteData(0, 6, MoreEventAddr, 0, 0, -1, 100)
         If Not get_val Then Return False
         get_val = ReadWriteData(0, 6, 30001, 0, 0, -1, 100)
         If Not get_val Then Return False

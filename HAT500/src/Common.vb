@@ -105,7 +105,7 @@ Handler:        '出错处理程序
                 End If
             End If
 
-            If ReadWriteData(ModAddr, 3, HAT560_RConfig_InitAddr, 51, 0) Then
+            If ReadWriteData(ModAddr, 3, HAT560_RConfig_InitAddr, HAT560_Config1.总数, 0) Then
                 If showBar = True Then
                     If NowWrite = True Then
                         FrmMain.ToolStripProgressBar1.Value = 20
@@ -114,7 +114,7 @@ Handler:        '出错处理程序
                     End If
                 End If
 
-                If ReadWriteData(ModAddr, 3, HAT560_RConfig_InitAddr + HAT560_WConfig_Addr2, 4, 0) Then
+                If ReadWriteData(ModAddr, 3, HAT560_RConfig_InitAddr + HAT560_WConfig_Addr2, HAT560_Config2.总数, 0) Then
                     If showBar = True Then
                         If NowWrite = True Then
                             FrmMain.ToolStripProgressBar1.Value = 30
@@ -131,7 +131,7 @@ Handler:        '出错处理程序
                 FrmMain.ToolStripProgressBar1.Value = 20
             End If
 
-            If ReadWriteData(ModAddr, 3, 1000, 12, 0) Then '读取定时器信息
+            If ReadWriteData(ModAddr, 3, Addr_Timers, Config_Timers.总数, 0) Then '读取定时器信息
                 If showBar = True Then
                     FrmMain.ToolStripProgressBar1.Value = 40
                 End If
@@ -139,7 +139,7 @@ Handler:        '出错处理程序
                 Return False
             End If
 
-            If ReadWriteData(ModAddr, 3, 1100, 23, 0) Then '读取系统设置信息
+            If ReadWriteData(ModAddr, 3, Addr_System, Config_System.总数, 0) Then '读取系统设置信息
                 If showBar = True Then
                     FrmMain.ToolStripProgressBar1.Value = 70
                 End If
@@ -147,7 +147,7 @@ Handler:        '出错处理程序
                 Return False
             End If
 
-            If ReadWriteData(ModAddr, 3, 1500, 2, 0) Then '读取输出设置
+            If ReadWriteData(ModAddr, 3, Addr_Output, Config_Output.总数, 0) Then '读取输出设置
                 If showBar = True Then
                     FrmMain.ToolStripProgressBar1.Value = 85
                 End If
@@ -155,7 +155,7 @@ Handler:        '出错处理程序
                 Return False
             End If
 
-            If ReadWriteData(ModAddr, 3, 1600, 4, 0) Then ':读取模块设置信息 
+            If ReadWriteData(ModAddr, 3, Addr_Module, Config_Module.总数, 0) Then ':读取模块设置信息 
                 If showBar = True Then
                     FrmMain.ToolStripProgressBar1.Value = 95
                 End If
@@ -486,14 +486,14 @@ Err_Exit:
                         Case HAT560_RConfig_InitAddr
                             InDataHead = 0
                         Case (HAT560_RConfig_InitAddr + HAT560_WConfig_Addr2)
-                            InDataHead = 0 + 51
-                        Case 1000
+                            InDataHead = 0 + HAT560_Config1.总数
+                        Case Addr_Timers
                             InDataHead = PY_Timers
-                        Case 1100
+                        Case Addr_System
                             InDataHead = PY_System
-                        Case 1500
+                        Case Addr_Output
                             InDataHead = PY_Output
-                        Case 1600
+                        Case Addr_Module
                             InDataHead = PY_Module
                     End Select
                 Else
@@ -1287,7 +1287,7 @@ Err_Exit:
     ''' so any other padding character stays in the string and would stop a match with "BQ3H".
     ''' </summary>
     Public Function ReadMoudleInfo() As Boolean
-        If ReadWriteData(ModAddr, 4, 0, 15, 0) = False Then
+        If ReadWriteData(ModAddr, 4, Addr_ModuleInfo_Fun04, ModuleInfo_Fun04.总数, 0) = False Then
             Return False
 
         End If

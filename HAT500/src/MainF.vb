@@ -56,7 +56,7 @@ Module MainF
                             End If
                         End If
                     Else
-                        If Common.ReadWriteData(ModAddr, 3, 0, 43, 0) = 0 Then
+                        If Common.ReadWriteData(ModAddr, 3, Addr_Monitor, Monitor.总数, 0) = 0 Then
                             WorkNum = 0
                         Else
                             ReDim Define.RealTimeData(42)
@@ -241,7 +241,7 @@ Module MainF
                             End If
                         End If
                     Else
-                        If Common.ReadWriteData(ModAddr, 3, 2000, 14, 0) = 0 Then
+                        If Common.ReadWriteData(ModAddr, 3, Addr_Adjust, Adjust_XS.总数, 0) = 0 Then
                             WorkNum = 0
                         Else
                             For k = 0 To 13
@@ -380,16 +380,16 @@ Module MainF
                     ' Each parameter block maps to its own register range: 1000, 1100, 1500 or
                     ' 1600, each plus the offset within the block.
                     If k < Define.PY_System Then
-                        j = 1000 + k
+                        j = Addr_Timers + k
                     End If
                     If k >= Define.PY_System And k < Define.PY_Input Then '写系统参数
-                        j = 1100 + k - Define.PY_System
+                        j = Addr_System + k - Define.PY_System
                     End If
                     If k >= Define.PY_Output And k < Define.PY_Module Then '写输出参数
-                        j = 1500 + k - Define.PY_Output
+                        j = Addr_Output + k - Define.PY_Output
                     End If
                     If k >= Define.PY_Module And k < Define.Config_Count Then '写模块参数
-                        j = 1600 + k - Define.PY_Module
+                        j = Addr_Module + k - Define.PY_Module
                     End If
                 End If
                 If Not W_error Then
