@@ -1311,17 +1311,16 @@ Err_Exit:
         Return True
     End Function
     ''' <summary>
-    ''' Appends msg to Log.txt and Error.txt in the all-users application data folder.
-    ''' exceptionFolder holds the Log.txt path and exceptionDestFile the Error.txt path. Log.txt is
+    ''' Appends msg to Log.txt and Error.txt in the all-users application data folder. Log.txt is
     ''' written only when it already exists, while Error.txt is created on first use. Errors while
     ''' writing are ignored.
     ''' </summary>
     Public Sub debugPrint(ByVal msg As String, Optional ByVal exceptionFlag As Boolean = False)
-        Dim exceptionFolder As String = ""
-        Dim exceptionDestFile As String = ""
+        Dim logPath As String = ""
+        Dim exceptionPath As String = ""
         If exceptionFlag Or debugLogFile Then
-            exceptionFolder = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & Chr(92) & "Log.txt"
-            exceptionDestFile = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & Chr(92) & "Error.txt"
+            logPath = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & Chr(92) & "Log.txt"
+            exceptionPath = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & Chr(92) & "Error.txt"
         End If
         ' Exception messages go to Error.txt and also to Log.txt. With debugException off they
         ' take the normal path, which needs both debugFlag and debugLogFile.
@@ -1329,18 +1328,18 @@ Err_Exit:
             Try
                 ' A file over 512 KiB (524288 bytes) is copied to its own name followed by a
                 ' yyyyMMddHHmmss stamp and ".txt", then emptied before the append.
-                If System.IO.File.Exists(exceptionDestFile) AndAlso FileLen(exceptionDestFile) > 512 * 1024 Then
-                    FileCopy(exceptionDestFile, exceptionDestFile & Format(Now(), "yyyyMMddHHmmss").ToString & ".txt")
-                    System.IO.File.Create(exceptionDestFile).Dispose()
+                If System.IO.File.Exists(exceptionPath) AndAlso FileLen(exceptionPath) > 512 * 1024 Then
+                    FileCopy(exceptionPath, exceptionPath & Format(Now(), "yyyyMMddHHmmss").ToString & ".txt")
+                    System.IO.File.Create(exceptionPath).Dispose()
                 End If
-                System.IO.File.AppendAllText(exceptionDestFile, msg & vbCrLf)
+                System.IO.File.AppendAllText(exceptionPath, msg & vbCrLf)
 
-                If System.IO.File.Exists(exceptionFolder) Then
-                    If FileLen(exceptionFolder) > 512 * 1024 Then
-                        FileCopy(exceptionFolder, exceptionFolder & Format(Now(), "yyyyMMddHHmmss").ToString & ".txt")
-                        System.IO.File.Create(exceptionFolder).Dispose()
+                If System.IO.File.Exists(logPath) Then
+                    If FileLen(logPath) > 512 * 1024 Then
+                        FileCopy(logPath, logPath & Format(Now(), "yyyyMMddHHmmss").ToString & ".txt")
+                        System.IO.File.Create(logPath).Dispose()
                     End If
-                    System.IO.File.AppendAllText(exceptionFolder, msg & vbCrLf)
+                    System.IO.File.AppendAllText(logPath, msg & vbCrLf)
                 End If
             Catch ex As Exception
             End Try
@@ -1349,12 +1348,12 @@ Err_Exit:
             If debugLogFile = False Then Exit Sub
             Try
 
-                If System.IO.File.Exists(exceptionFolder) Then
-                    If FileLen(exceptionFolder) > 512 * 1024 Then
-                        FileCopy(exceptionFolder, exceptionFolder & Format(Now(), "yyyyMMddHHmmss").ToString & ".txt")
-                        System.IO.File.Create(exceptionFolder).Dispose()
+                If System.IO.File.Exists(logPath) Then
+                    If FileLen(logPath) > 512 * 1024 Then
+                        FileCopy(logPath, logPath & Format(Now(), "yyyyMMddHHmmss").ToString & ".txt")
+                        System.IO.File.Create(logPath).Dispose()
                     End If
-                    System.IO.File.AppendAllText(exceptionFolder, msg & vbCrLf)
+                    System.IO.File.AppendAllText(logPath, msg & vbCrLf)
                 End If
             Catch ex As Exception
             End Try

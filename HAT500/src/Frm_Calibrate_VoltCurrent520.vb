@@ -27,7 +27,7 @@ Public Class Frm_Calibrate_VoltCurrent520
     ''' <summary>
     ''' Stops polling and clears the read request so that no ticks run against a closed form.
     ''' </summary>
-    Private Sub Frm_Calibrate_MultiSet_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Frm_Calibrate_VoltCurrent520_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Timer1.Enabled = False
         NorleNix.Common.ComCmd.ReadJZData = False
     End Sub

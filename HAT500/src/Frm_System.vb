@@ -1,7 +1,7 @@
 Imports NorleNix.Common
 Public Class Frm_System
 
-    Private Sub Frm_Gens_EnnabledChanged(sender As Object, e As System.EventArgs) Handles MyBase.EnabledChanged
+    Private Sub Frm_System_EnabledChanged(sender As Object, e As System.EventArgs) Handles MyBase.EnabledChanged
         ' ReadWriteFlag sets the direction on every enable change: True reloads the page from the
         ' table, False saves the page into it.
         If ReadWriteFlag Then
@@ -10,7 +10,7 @@ Public Class Frm_System
             WriteValue()
         End If
     End Sub
-    Private Sub Frm_Gens_FormClosed(sender As Object, e As System.EventArgs) Handles MyBase.FormClosed
+    Private Sub Frm_System_FormClosed(sender As Object, e As System.EventArgs) Handles MyBase.FormClosed
 
         ' When NOTWriteData is set, closing leaves the table unchanged.
         If NOTWriteData Then
@@ -20,7 +20,7 @@ Public Class Frm_System
 
     End Sub
 
-    Private Sub Frm_Gens_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_System_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' InitValue(1) = 0 selects Chinese; any other value selects English, the same test
         ' Linguister uses.
         If InitValue(1) = 0 Then

@@ -444,11 +444,11 @@ Public Class Common
     End Sub
 
     Public Shared Sub debugPrint(ByVal msg As String, Optional ByVal exceptionFlag As Boolean = False)
-        Dim dllPath As String = ""
+        Dim logPath As String = ""
         Dim exceptionPath As String = ""
         ' Nothing is logged unless this is an exception or debugLogFile is on.
         If (exceptionFlag = True) Or (debugLogFile = True) Then
-            dllPath = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & "\Log.txt"
+            logPath = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & "\Log.txt"
             exceptionPath = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & "\Error.txt"
         Else
             Return
@@ -467,12 +467,12 @@ Public Class Common
 
                 ' The message also goes to Log.txt under the same size rule. A missing Log.txt is
                 ' never created here.
-                If File.Exists(dllPath) Then
-                    If FileSystem.FileLen(dllPath) > 1024 * 1024 \ 2 Then
-                        FileSystem.FileCopy(dllPath, dllPath & Format(Now, "yyyyMMddHHmmss").ToString & ".txt")
-                        System.IO.File.Create(dllPath).Dispose()
+                If File.Exists(logPath) Then
+                    If FileSystem.FileLen(logPath) > 1024 * 1024 \ 2 Then
+                        FileSystem.FileCopy(logPath, logPath & Format(Now, "yyyyMMddHHmmss").ToString & ".txt")
+                        System.IO.File.Create(logPath).Dispose()
                     End If
-                    File.AppendAllText(dllPath, msg & vbCrLf)
+                    File.AppendAllText(logPath, msg & vbCrLf)
                 End If
 
             Catch ex As Exception
@@ -483,12 +483,12 @@ Public Class Common
                 Try
                     If debugLogFile = True Then
                         ' Only an existing Log.txt is written. Any file error is ignored.
-                        If File.Exists(dllPath) Then
-                            If FileSystem.FileLen(dllPath) > 1024 * 1024 \ 2 Then
-                                FileSystem.FileCopy(dllPath, dllPath & Format(Now, "yyyyMMddHHmmss").ToString & ".txt")
-                                System.IO.File.Create(dllPath).Dispose()
+                        If File.Exists(logPath) Then
+                            If FileSystem.FileLen(logPath) > 1024 * 1024 \ 2 Then
+                                FileSystem.FileCopy(logPath, logPath & Format(Now, "yyyyMMddHHmmss").ToString & ".txt")
+                                System.IO.File.Create(logPath).Dispose()
                             End If
-                            File.AppendAllText(dllPath, msg & vbCrLf)
+                            File.AppendAllText(logPath, msg & vbCrLf)
                         End If
                     End If
                 Catch ex As Exception
