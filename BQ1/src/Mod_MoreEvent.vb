@@ -110,7 +110,7 @@ Public Module Mod_MoreEvent
                 If Not Get_Val Then Return False
                 ProgressBarShow(40 + 10 * (i + 1))
                 Data = InData(0)
-                MoreEventRecord_Big(i).EventType = CStr(GetDisplayStr(MoreEvent_C, MoreEvent_TW, MoreEvent_E, Data))
+                MoreEventRecord_Big(i).EventType = GetDisplayStr(MoreEvent_C, MoreEvent_TW, MoreEvent_E, Data)
                 ' Each register packs two fields, low byte first: year and month, day and hour,
                 ' minute and second, matching enum_MoreEventRecord_Big.
                 MoreEventRecord_Big(i).EventDate = "20" & Right(Format((InData(1) Mod 256), "00"), 2) & "-" & Right(Format((InData(1) >> 8), "00"), 2) & "-" & Right(Format((InData(2) Mod 256), "00"), 2)

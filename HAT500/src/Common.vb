@@ -183,10 +183,8 @@ Handler:        '出错处理程序
         Dim DataCount As UInt16 = 0
         Dim CurDataLeng As UInt16
         Dim BufHead As UInt16 = 0 '接收缓冲区起始字节
-        Dim ByteCout As Byte = 3
         Dim StartByteCout As Byte = 3
         Dim TotalChars As UInt16
-        Dim Return_FunNum As UInt16 = 0
         Dim Finished As Boolean
 
         On Error GoTo Err_Exit
@@ -255,7 +253,7 @@ Handler:        '出错处理程序
         DataBuf(6) = CRCL
         DataBuf(7) = CRCH
 
-        debugPrint(Format(Now(), "yyyy-MM-dd HH:mm:ss.fff").ToString & "ReadWriteData" & IIf(USB_Com, "USB", "COM") & "发送数据" & vbTab & ByteArray2HexString(DataBuf))
+        debugPrint(Format(Now(), "yyyy-MM-dd HH:mm:ss.fff") & "ReadWriteData" & IIf(USB_Com, "USB", "COM") & "发送数据" & vbTab & ByteArray2HexString(DataBuf))
 
         If USB_Com Then
             If WriteReport(DataBuf) = 0 Then GoTo Err_Exit
@@ -336,8 +334,8 @@ Err_Exit:
         Dim Finished As Boolean
         Dim TotalChars As UInt16
         Dim t As String
-        t = Format(Now(), "yyyy-MM-dd HH:mm:ss.fff").ToString & "ReadWriteData功能码" & FunNum & "停止位" & CInt(COM.StopBits)
-        t = t & "起始地址" & vbTab & CUInt(StartAddr) & "长度" & CUInt(DataLeng)
+        t = Format(Now(), "yyyy-MM-dd HH:mm:ss.fff") & "ReadWriteData功能码" & FunNum & "停止位" & CInt(COM.StopBits)
+        t = t & "起始地址" & vbTab & StartAddr & "长度" & DataLeng
         NorleNix.Common.debugPrint(t, False)
         DataCount = 0
         BufHead = 0
@@ -423,7 +421,7 @@ Err_Exit:
                 DataBuf(6) = CRCL
                 DataBuf(7) = CRCH
 
-                debugPrint(Format(Now(), "yyyy-MM-dd HH:mm:ss.fff").ToString & "ReadWriteData" & IIf(USB_Com, "USB", "COM") & "发送数据" & vbTab & ByteArray2HexString(DataBuf))
+                debugPrint(Format(Now(), "yyyy-MM-dd HH:mm:ss.fff") & "ReadWriteData" & IIf(USB_Com, "USB", "COM") & "发送数据" & vbTab & ByteArray2HexString(DataBuf))
                 If USB_Com Then
                     If WriteReport(DataBuf) = 0 Then GoTo Err_Exit
                 Else
@@ -465,7 +463,7 @@ Err_Exit:
                     COM.Read(DataBuf, 0, ByteNum)
                     COM.DiscardInBuffer()
                 End If
-                debugPrint(Format(Now(), "yyyy-MM-dd HH:mm:ss.fff").ToString & "ReadWriteData收到数据" & vbTab & ByteArray2HexString(DataBuf))
+                debugPrint(Format(Now(), "yyyy-MM-dd HH:mm:ss.fff") & "ReadWriteData收到数据" & vbTab & ByteArray2HexString(DataBuf))
                 ' The CRC is computed over every byte but the last two and compared against them,
                 ' low byte first.
                 CRCH = &HFF : CRCL = &HFF
@@ -836,8 +834,8 @@ Err_Exit:
     Private Sub ReadEvent(ByVal Num As Integer)
 
         EventLog(Num, 0) = "20" & Hex(InData(0) >> 8).PadLeft(2, "0") & "/" & Hex(InData(0) And &HFF).PadLeft(2, "0") & "/" & Hex(InData(1) >> 8).PadLeft(2, "0") & vbCrLf & Hex(InData(1) And &HFF).PadLeft(2, "0") & ":" & Hex(InData(2) >> 8).PadLeft(2, "0") & ":" & Hex(InData(2) And &HFF).PadLeft(2, "0")
-        EventLog(Num, 1) = "UA1=" & CUInt(InData(3)) & vbCrLf & "UB1=" & CUInt(InData(4)) & vbCrLf & "UC1=" & CUInt(InData(5))
-        EventLog(Num, 2) = "UA2=" & CUInt(InData(6)) & vbCrLf & "UB2=" & CUInt(InData(7)) & vbCrLf & "UC2=" & CUInt(InData(8))
+        EventLog(Num, 1) = "UA1=" & InData(3) & vbCrLf & "UB1=" & InData(4) & vbCrLf & "UC1=" & InData(5)
+        EventLog(Num, 2) = "UA2=" & InData(6) & vbCrLf & "UB2=" & InData(7) & vbCrLf & "UC2=" & InData(8)
         EventLog(Num, 3) = Format(InData(12) / 10, "0.0")
         EventLog(Num, 4) = Format(InData(13) / 10, "0.0")
         EventLog(Num, 5) = Event_Type(InData(16))
@@ -1099,7 +1097,6 @@ Err_Exit:
 
         Dim ReadDataLeng, CurDataLeng As UInt16
         Dim Finished As Boolean
-        Dim DataLeng2 As UInt64 = DataLeng
         Dim TotalChars As UInt16
         DataCount = 0
         BufHead = 0
@@ -1242,9 +1239,7 @@ Err_Exit:
     Public Function LoadConfigsName(ByVal FileName As String) As String
         Dim F_Handle As Integer
         Dim st2 As String
-        Dim temstr As String
         st2 = ""
-        temstr = ""
 
         Dim doc As New System.Xml.XmlDocument()
         Try
@@ -1252,8 +1247,7 @@ Err_Exit:
             doc.XmlResolver = Nothing
             doc.Load(FileName)
             Dim ConfigNameNode As Xml.XmlNode = doc.SelectSingleNode("//ConName")
-            Dim temStr2 As String = Trim(ConfigNameNode.InnerText)
-            LoadConfigsName = temStr2
+            LoadConfigsName = Trim(ConfigNameNode.InnerText)
             Exit Function
         Catch ex As Exception
         Finally
@@ -1268,8 +1262,7 @@ Err_Exit:
                 ' the name "a". A field shorter than 3 characters throws and ends the scan.
                 Input(F_Handle, st2)
                 If Trim(st2).Substring(0, 3).ToUpper = "CON" Then
-                    temstr = st2.Substring(st2.IndexOf("=") + 1)
-                    LoadConfigsName = temstr
+                    LoadConfigsName = st2.Substring(st2.IndexOf("=") + 1)
                     Exit Function
                 End If
             Loop
@@ -1329,14 +1322,14 @@ Err_Exit:
                 ' A file over 512 KiB (524288 bytes) is copied to its own name followed by a
                 ' yyyyMMddHHmmss stamp and ".txt", then emptied before the append.
                 If System.IO.File.Exists(exceptionPath) AndAlso FileLen(exceptionPath) > 512 * 1024 Then
-                    FileCopy(exceptionPath, exceptionPath & Format(Now(), "yyyyMMddHHmmss").ToString & ".txt")
+                    FileCopy(exceptionPath, exceptionPath & Format(Now(), "yyyyMMddHHmmss") & ".txt")
                     System.IO.File.Create(exceptionPath).Dispose()
                 End If
                 System.IO.File.AppendAllText(exceptionPath, msg & vbCrLf)
 
                 If System.IO.File.Exists(logPath) Then
                     If FileLen(logPath) > 512 * 1024 Then
-                        FileCopy(logPath, logPath & Format(Now(), "yyyyMMddHHmmss").ToString & ".txt")
+                        FileCopy(logPath, logPath & Format(Now(), "yyyyMMddHHmmss") & ".txt")
                         System.IO.File.Create(logPath).Dispose()
                     End If
                     System.IO.File.AppendAllText(logPath, msg & vbCrLf)
@@ -1350,7 +1343,7 @@ Err_Exit:
 
                 If System.IO.File.Exists(logPath) Then
                     If FileLen(logPath) > 512 * 1024 Then
-                        FileCopy(logPath, logPath & Format(Now(), "yyyyMMddHHmmss").ToString & ".txt")
+                        FileCopy(logPath, logPath & Format(Now(), "yyyyMMddHHmmss") & ".txt")
                         System.IO.File.Create(logPath).Dispose()
                     End If
                     System.IO.File.AppendAllText(logPath, msg & vbCrLf)

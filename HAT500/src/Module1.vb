@@ -89,9 +89,6 @@ Module Initial_Value
 
         Dim i As Integer = 0
 
-        Dim j As Integer = 0
-        Dim str As String = ""
-
         ' ReDim without Preserve drops any names set earlier.
         ReDim GetActionName(63)
 
@@ -159,8 +156,6 @@ Module Initial_Value
 
 
         ReDim GetName(54)
-        Dim j As Integer = 0
-        Dim str As String = ""
 
         ' Value 0 picks Chinese names. Every other value, including out-of-range ones, picks
         ' English. InitValue must be loaded before this runs.
@@ -435,14 +430,9 @@ Module Initial_Value
     '520相关
     Public Sub Fun_Name_init520()
 
-        Dim i As Integer = 0
-
-
         ' Sized like InitConfig from IndataConfig_Init520, so each name lines up with the value at
         ' the same index.
         ReDim GetName(Config_Count - 1)
-        Dim j As Integer = 0
-        Dim str As String = ""
 
         ' Same rule as the 500 names: 0 gives Chinese, any other value gives English.
         Select Case NorleNix.Common.InitValue(1)

@@ -460,7 +460,7 @@ Public Class Common
                 ' name followed by a yyyyMMddHHmmss stamp and ".txt", then emptied. A missing Error.txt
                 ' is created by the append.
                 If File.Exists(exceptionPath) AndAlso FileSystem.FileLen(exceptionPath) > 1024 * 1024 \ 2 Then
-                    FileSystem.FileCopy(exceptionPath, exceptionPath & Format(Now, "yyyyMMddHHmmss").ToString & ".txt")
+                    FileSystem.FileCopy(exceptionPath, exceptionPath & Format(Now, "yyyyMMddHHmmss") & ".txt")
                     System.IO.File.Create(exceptionPath).Dispose()
                 End If
                 File.AppendAllText(exceptionPath, msg & vbCrLf)
@@ -469,7 +469,7 @@ Public Class Common
                 ' never created here.
                 If File.Exists(logPath) Then
                     If FileSystem.FileLen(logPath) > 1024 * 1024 \ 2 Then
-                        FileSystem.FileCopy(logPath, logPath & Format(Now, "yyyyMMddHHmmss").ToString & ".txt")
+                        FileSystem.FileCopy(logPath, logPath & Format(Now, "yyyyMMddHHmmss") & ".txt")
                         System.IO.File.Create(logPath).Dispose()
                     End If
                     File.AppendAllText(logPath, msg & vbCrLf)
@@ -485,7 +485,7 @@ Public Class Common
                         ' Only an existing Log.txt is written. Any file error is ignored.
                         If File.Exists(logPath) Then
                             If FileSystem.FileLen(logPath) > 1024 * 1024 \ 2 Then
-                                FileSystem.FileCopy(logPath, logPath & Format(Now, "yyyyMMddHHmmss").ToString & ".txt")
+                                FileSystem.FileCopy(logPath, logPath & Format(Now, "yyyyMMddHHmmss") & ".txt")
                                 System.IO.File.Create(logPath).Dispose()
                             End If
                             File.AppendAllText(logPath, msg & vbCrLf)
