@@ -35,14 +35,14 @@ Public Class FrmMain
     ''' RealTimeData 27 and 28). The event log serves both.
     ''' </summary>
     Private Sub ShowFirstPage()
-        Dim b As Boolean = (InitValue(0) = "BQ3H")
-        SystemToolStripMenuItem.Enabled = b
-        ClockToolStripMenuItem.Enabled = b
-        TimersToolStripMenuItem.Enabled = Not b
-        VoltageToolStripMenuItem.Enabled = Not b
-        FrequencyToolStripMenuItem.Enabled = Not b
-        VoltCalibrateToolStripMenuItem.Enabled = Not b
-        If b Then
+        Dim isBQ3H As Boolean = (InitValue(0) = "BQ3H")
+        SystemToolStripMenuItem.Enabled = isBQ3H
+        ClockToolStripMenuItem.Enabled = isBQ3H
+        TimersToolStripMenuItem.Enabled = Not isBQ3H
+        VoltageToolStripMenuItem.Enabled = Not isBQ3H
+        FrequencyToolStripMenuItem.Enabled = Not isBQ3H
+        VoltCalibrateToolStripMenuItem.Enabled = Not isBQ3H
+        If isBQ3H Then
             ShowPage(Frm_System)
         Else
             ShowPage(Frm_Timers520)
@@ -83,31 +83,31 @@ Public Class FrmMain
 
     Private Sub Linguister()
         ' 0 selects Chinese texts; any other value selects English.
-        Dim c As Boolean = (InitValue(1) = 0)
-        CommandToolStripMenuItem.Text = IIf(c, "操作", "Commands")
-        ReadConfigToolStripMenuItem.Text = IIf(c, "读取配置", "Read Settings")
-        WriteConfigToolStripMenuItem.Text = IIf(c, "写入配置", "Write Settings")
-        Close1ToolStripMenuItem.Text = IIf(c, "一路合闸", "Close 1#")
-        Close2ToolStripMenuItem.Text = IIf(c, "二路合闸", "Close 2#")
-        AutoManualToolStripMenuItem.Text = IIf(c, "自动/手动", "Auto/Manual")
-        UploadPictureToolStripMenuItem.Text = IIf(c, "上传图片", "Upload Picture")
-        SettingsToolStripMenuItem.Text = IIf(c, "参数设置", "Settings")
-        TimersToolStripMenuItem.Text = IIf(c, "定时器", "Timers")
-        SystemToolStripMenuItem.Text = IIf(c, "系统", "System")
-        VoltageToolStripMenuItem.Text = IIf(c, "电压", "Voltage")
-        FrequencyToolStripMenuItem.Text = IIf(c, "频率", "Frequency")
-        EventLogToolStripMenuItem.Text = IIf(c, "事件记录", "Event Log")
-        CalibrateToolStripMenuItem.Text = IIf(c, "校准", "Calibration")
-        ClockToolStripMenuItem.Text = IIf(c, "时钟校准", "Clock")
-        VoltCalibrateToolStripMenuItem.Text = IIf(c, "电压校准", "Voltage")
-        ToolStripLabel1.Text = IIf(c, "型号", "Model")
-        ToolStripLabel2.Text = IIf(c, "端口", "Port")
-        ToolStripLabel3.Text = IIf(c, "语言", "Language")
+        Dim chinese As Boolean = (InitValue(1) = 0)
+        CommandToolStripMenuItem.Text = IIf(chinese, "操作", "Commands")
+        ReadConfigToolStripMenuItem.Text = IIf(chinese, "读取配置", "Read Settings")
+        WriteConfigToolStripMenuItem.Text = IIf(chinese, "写入配置", "Write Settings")
+        Close1ToolStripMenuItem.Text = IIf(chinese, "一路合闸", "Close 1#")
+        Close2ToolStripMenuItem.Text = IIf(chinese, "二路合闸", "Close 2#")
+        AutoManualToolStripMenuItem.Text = IIf(chinese, "自动/手动", "Auto/Manual")
+        UploadPictureToolStripMenuItem.Text = IIf(chinese, "上传图片", "Upload Picture")
+        SettingsToolStripMenuItem.Text = IIf(chinese, "参数设置", "Settings")
+        TimersToolStripMenuItem.Text = IIf(chinese, "定时器", "Timers")
+        SystemToolStripMenuItem.Text = IIf(chinese, "系统", "System")
+        VoltageToolStripMenuItem.Text = IIf(chinese, "电压", "Voltage")
+        FrequencyToolStripMenuItem.Text = IIf(chinese, "频率", "Frequency")
+        EventLogToolStripMenuItem.Text = IIf(chinese, "事件记录", "Event Log")
+        CalibrateToolStripMenuItem.Text = IIf(chinese, "校准", "Calibration")
+        ClockToolStripMenuItem.Text = IIf(chinese, "时钟校准", "Clock")
+        VoltCalibrateToolStripMenuItem.Text = IIf(chinese, "电压校准", "Voltage")
+        ToolStripLabel1.Text = IIf(chinese, "型号", "Model")
+        ToolStripLabel2.Text = IIf(chinese, "端口", "Port")
+        ToolStripLabel3.Text = IIf(chinese, "语言", "Language")
         Dim keep As Boolean = Filling
         Filling = True
         ToolStripComboBox3.Items.Clear()
-        ToolStripComboBox3.Items.AddRange(IIf(c, Language_C, Language_E))
-        ToolStripComboBox3.SelectedIndex = IIf(c, 0, 1)
+        ToolStripComboBox3.Items.AddRange(IIf(chinese, Language_C, Language_E))
+        ToolStripComboBox3.SelectedIndex = IIf(chinese, 0, 1)
         Filling = keep
     End Sub
 
