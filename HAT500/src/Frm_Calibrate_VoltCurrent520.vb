@@ -1,5 +1,3 @@
-Imports NorleNix.Define
-
 ''' <summary>
 ''' Calibration form for two supplies. Every tick it copies live readings and current factors from
 ''' shared data. Each button computes new factors from a typed reference value and hands them to the
